@@ -545,6 +545,7 @@ Public Class AttSync
 
         AddHandler pAcadDocEd.SelectionAdded, AddressOf AcadDocED_SelSetObjectAdded
         AddHandler pAcadDocEd.SelectionRemoved, AddressOf AcadDocED_SelSetObjectRemoved
+        pUCAttEdit.DocChanged(e.Document)
     End Sub
     ''' <summary>
     ''' Selection events can fire many times per pick. Reading the selection is deferred until

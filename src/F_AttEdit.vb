@@ -11,13 +11,14 @@ Public Class F_AttEdit
         dgv_Atts.DataSource = (From att As TORTERIOAtt In atts.Values Select att).ToArray
     End Sub
     ''' <summary>
-    ''' Only sets the fields that Load reads; atts must be set before the form loads.
+    ''' Sets the fields that Load reads, then shows the form.
     ''' </summary>
     Public Shared Sub StartEdit(ByVal doc As Document, ByVal blkID As ObjectId, ByVal atts As SortedDictionary(Of String, TORTERIOAtt))
         Dim frm As New F_AttEdit
         frm.acaddoc = doc
         frm.blkID = blkID
         frm.atts = atts
+        frm.Show()
     End Sub
     ''' <summary>
     ''' fills the lst_Attvals with the Values of the single attribute
@@ -36,9 +37,32 @@ Public Class F_AttEdit
     ''' let the user edit the Value
     ''' </summary>
     Private Sub lst_AttVals_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lst_AttVals.MouseDoubleClick
-
+        ' Only the bound entry in atts changes; Speichern writes it to the drawing.
+        dgv_Atts.CurrentRow.Cells("col_AttValue").Value = lst_AttVals.SelectedItem
     End Sub
     Private Sub lst_AttVals_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lst_AttVals.SelectedIndexChanged
 
+    End Sub
+    ''' <summary>
+    ''' Writes each attribute's value to that tag of the block reference blkID, then closes.
+    ''' </summary>
+    Private Sub cmd_Save_Click(sender As Object, e As EventArgs) Handles cmd_Save.Click
+        Dim trans As Transaction = Nothing
+        Dim DocLock As DocumentLock = Nothing
+
+        Try
+            DocLock = acaddoc.LockDocument
+            trans = acaddoc.TransactionManager.StartTransaction()
+            Dim blkref As BlockReference = CType(trans.GetObject(blkID, OpenMode.ForWrite), BlockReference)
+            For Each att As TORTERIOAtt In atts.Values
+                TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(trans, blkref.AttributeCollection, att.AttTag, att.AttVal, False, False)
+            Next
+            trans.Commit()
+            DocLock.Dispose()
+            Close()
+        Catch ex As Exception
+            If trans IsNot Nothing Then trans.Dispose()
+            If DocLock IsNot Nothing Then DocLock.Dispose()
+        End Try
     End Sub
 End Class

@@ -26,6 +26,7 @@ Public Class UC_AttEdit
             .blkID = blkID,
             .atts = atts
         }
+        f.Show()
     End Sub
 
     ''' <summary>
