@@ -79,13 +79,13 @@ Public Class AttSync
                         ' space layouts are not visited.
                         Dim ms As BlockTableRecord = TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(ta, doc.Database, OpenMode.ForWrite)
                         For Each objID As ObjectId In ms
-                            Dim ent As Entity = ta.GetObject(objID, OpenMode.ForWrite)
+                            Dim ent As Entity = ta.GetObject(objID, OpenMode.ForWrite, False, True)
                             If TypeOf ent Is BlockReference Then
                                 Dim BlkRef As BlockReference = DirectCast(ent, BlockReference)
                                 If Not BlkRef.AttributeCollection Is Nothing Then
                                     If BlkRef.AttributeCollection.Count > 0 Then
                                         For Each attid As ObjectId In BlkRef.AttributeCollection
-                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite)
+                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite, False, True)
                                             ' The tag match ignores case, and every block in
                                             ' model space that has the tag is changed, not only
                                             ' the picked one.
@@ -103,6 +103,7 @@ Public Class AttSync
                 ' This commits even when the pick was cancelled or was not an attribute; in
                 ' that case nothing was changed.
                 ta.Commit()
+                ta.Dispose()
             End If
 
             dLOCK.Dispose()
@@ -148,13 +149,13 @@ Public Class AttSync
 
                         Dim ms As BlockTableRecord = TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(ta, doc.Database, OpenMode.ForWrite)
                         For Each objID As ObjectId In ms
-                            Dim ent As Entity = ta.GetObject(objID, OpenMode.ForWrite)
+                            Dim ent As Entity = ta.GetObject(objID, OpenMode.ForWrite, False, True)
                             If TypeOf ent Is BlockReference Then
                                 Dim BlkRef As BlockReference = DirectCast(ent, BlockReference)
                                 If Not BlkRef.AttributeCollection Is Nothing Then
                                     If BlkRef.AttributeCollection.Count > 0 Then
                                         For Each attid As ObjectId In BlkRef.AttributeCollection
-                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite)
+                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite, False, True)
                                             If att.Tag.ToLower = attag.ToLower Then
                                                 att.Height = AttHeight
                                             End If
@@ -167,6 +168,7 @@ Public Class AttSync
                 End If
 
                 ta.Commit()
+                ta.Dispose()
             End If
             dLOCK.Dispose()
         Catch ex As System.Exception
@@ -217,10 +219,12 @@ Public Class AttSync
                             Dim attEnt As Entity = ta.GetObject(getEnt_res.ObjectId, OpenMode.ForRead)
                             If TypeOf attEnt Is AttributeReference Then
                                 selectAttName = DirectCast(attEnt, AttributeReference).Tag
+                            Else
+                                justSelAtts = True
                             End If
                         Else
-                            ' A cancelled pick skips the loop below, so no attribute is
-                            ' restyled.
+                            ' A cancelled pick, like a pick that is not an attribute, skips the
+                            ' loop below, so no attribute is restyled.
                             justSelAtts = True
                         End If
                     Else
@@ -229,15 +233,15 @@ Public Class AttSync
                     Dim ms As BlockTableRecord = TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(ta, doc.Database, OpenMode.ForWrite)
                     If justSelAtts = False Then
                         For Each objID As ObjectId In ms
-                            ' The last argument opens entities on locked layers for write, so
-                            ' their attributes are restyled too.
+                            ' The last argument opens entities on locked layers for write, and
+                            ' their attributes below likewise, so those are restyled too.
                             Dim ent As Entity = ta.GetObject(objID, OpenMode.ForWrite, False, True)
                             If TypeOf ent Is BlockReference Then
                                 Dim BlkRef As BlockReference = DirectCast(ent, BlockReference)
                                 If Not BlkRef.AttributeCollection Is Nothing Then
                                     If BlkRef.AttributeCollection.Count > 0 Then
                                         For Each attid As ObjectId In BlkRef.AttributeCollection
-                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite)
+                                            Dim att As AttributeReference = ta.GetObject(attid, OpenMode.ForWrite, False, True)
                                             ' An empty name matches every attribute.
                                             If att.Tag.ToLower = selectAttName.ToLower OrElse selectAttName = "" Then
                                                 att.TextStyleId = StyleTr.ObjectId
@@ -251,6 +255,7 @@ Public Class AttSync
                 End If
 
                 ta.Commit()
+                ta.Dispose()
             End If
             dLOCK.Dispose()
         Catch ex As System.Exception
@@ -327,10 +332,11 @@ Public Class AttSync
                         Dim bt As BlockTable = ta.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
                         For Each btrid As ObjectId In bt
                             Dim btr As BlockTableRecord = ta.GetObject(btrid, OpenMode.ForRead)
-                            ' Each call opens its own transaction inside this read-only outer
-                            ' one.
+                            ' Each call opens its own transaction inside this outer one, which
+                            ' is committed, as disposing it uncommitted would undo every sync.
                             DoAttSync(doc, btr.Name, JustNewAtts, False)
                         Next
+                        ta.Commit()
                         ta.Dispose()
                     Catch ex As System.Exception
                         ta.Dispose()
@@ -391,6 +397,7 @@ Public Class AttSync
                 End If
             End If
             ta.Commit()
+            ta.Dispose()
             dLOCK.Dispose()
             ' Messages are shown only if an error was recorded since MsgID.
             If TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(CLng(MsgID)) = True Then
@@ -399,9 +406,11 @@ Public Class AttSync
 
         Catch ex As System.Exception
             ' Disposing the uncommitted transaction rolls back the whole sync for this block
-            ' name, and no message is shown.
+            ' name, and the error is shown.
             If ta IsNot Nothing Then ta.Dispose()
             If dLOCK IsNot Nothing Then dLOCK.Dispose()
+            TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Synchronisieren von " & Blockname, "DrasaRex.AttSync.DoAttSync", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
+            TORTERIOTools.TORTERIOMessaging.MessagesShow(CLng(MsgID), TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
         End Try
     End Sub
     ''' <summary>
@@ -538,11 +547,10 @@ Public Class AttSync
     ''' that document.
     ''' </summary>
     Private Shared Sub pAcadDocMan_DocumentActivated(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs) Handles pAcadDocMan.DocumentActivated
-        pAcadDocEd = e.Document.Editor
-
         RemoveHandler pAcadDocEd.SelectionAdded, AddressOf AcadDocED_SelSetObjectAdded
         RemoveHandler pAcadDocEd.SelectionRemoved, AddressOf AcadDocED_SelSetObjectRemoved
 
+        pAcadDocEd = e.Document.Editor
         AddHandler pAcadDocEd.SelectionAdded, AddressOf AcadDocED_SelSetObjectAdded
         AddHandler pAcadDocEd.SelectionRemoved, AddressOf AcadDocED_SelSetObjectRemoved
         pUCAttEdit.DocChanged(e.Document)

@@ -44,7 +44,8 @@ Public Class F_AttEdit
 
     End Sub
     ''' <summary>
-    ''' Writes each attribute's value to that tag of the block reference blkID, then closes.
+    ''' Writes each attribute's value to that tag of the block reference blkID, then closes. On an
+    ''' error nothing is written, the error is shown and the form stays open.
     ''' </summary>
     Private Sub cmd_Save_Click(sender As Object, e As EventArgs) Handles cmd_Save.Click
         Dim trans As Transaction = Nothing
@@ -58,11 +59,15 @@ Public Class F_AttEdit
                 TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(trans, blkref.AttributeCollection, att.AttTag, att.AttVal, False, False)
             Next
             trans.Commit()
+            trans.Dispose()
             DocLock.Dispose()
             Close()
         Catch ex As Exception
             If trans IsNot Nothing Then trans.Dispose()
             If DocLock IsNot Nothing Then DocLock.Dispose()
+            Dim MsgID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Attributwerte", "DrasaRex.F_AttEdit.cmd_Save_Click", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgID, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
         End Try
     End Sub
 End Class

@@ -82,8 +82,11 @@ Public Class UC_AttEdit
                 trans.Dispose()
 
             Catch ex As Exception
-                ' DispAtts still runs with the blocks collected before the failure.
+                ' DispAtts still runs with the blocks collected before the failure, and the error is shown.
                 If trans IsNot Nothing Then trans.Dispose()
+                Dim MsgID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Lesen der ausgewählten Blöcke", "DrasaRex.UC_AttEdit.SelectionChanged", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgID, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
             End Try
 
         Else
@@ -101,6 +104,8 @@ Public Class UC_AttEdit
     Public Sub DocChanged(doc As Document)
         ' The ObjectIds belong to the previous document's database and must not be reused.
         pSelectedBlks = Nothing
+        dgv_Atts.DataSource = Nothing
+        lst_AttVals.Items.Clear()
 
     End Sub
 
@@ -223,14 +228,18 @@ Public Class UC_AttEdit
             Next
 
             ' All blocks are committed together. If any block fails, disposing the uncommitted
-            ' transaction drops every change.
+            ' transaction drops every change, and the error is shown.
             trans.Commit()
+            trans.Dispose()
 
             'unlock the Docspace.
             DocLock.Dispose()
         Catch ex As Exception
             If trans IsNot Nothing Then trans.Dispose()
             If DocLock IsNot Nothing Then DocLock.Dispose()
+            Dim MsgID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Attributwerte", "DrasaRex.UC_AttEdit.writeAtts", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgID, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
 
         End Try
 

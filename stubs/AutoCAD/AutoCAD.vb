@@ -97,20 +97,23 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Structure
 
-    ''' <summary>One drawing: its objects by handle, a block table and a text style table.</summary>
+    ''' <summary>One drawing: its objects by handle, a block table, a text style table and a layer table.</summary>
     Public NotInheritable Class Database
         Friend ReadOnly Objects As New Dictionary(Of Long, DBObject)
         Private pLastHandle As Long = 0
         Public ReadOnly Property TransactionManager As New TransactionManager
         Public ReadOnly Property BlockTableId As ObjectId
         Public ReadOnly Property TextStyleTableId As ObjectId
+        Public ReadOnly Property LayerTableId As ObjectId
 
         Public Sub New()
             _BlockTableId = Add(New BlockTable, Nothing)
             _TextStyleTableId = Add(New TextStyleTable, Nothing)
+            _LayerTableId = Add(New LayerTable, Nothing)
             Add(New BlockTableRecord With {.Name = "*Model_Space"}, BlockTableId.Obj)
             Add(New BlockTableRecord With {.Name = "*Paper_Space"}, BlockTableId.Obj)
             Add(New TextStyleTableRecord With {.Name = "Standard"}, TextStyleTableId.Obj)
+            Add(New LayerTableRecord With {.Name = "0"}, LayerTableId.Obj)
         End Sub
 
         ''' <summary>Gives the object a handle and puts it into the drawing, held by owner.</summary>
@@ -214,6 +217,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean, forceOnLockedLayers As Boolean) As DBObject
             If id.Obj Is Nothing Then Throw New ArgumentException("eNullObjectId")
             If id.Obj.IsErased AndAlso Not openErased Then Throw New InvalidOperationException("eWasErased")
+            Dim layer As LayerTableRecord = If(TypeOf id.Obj Is Entity, TryCast(DirectCast(id.Obj, Entity).LayerId.Obj, LayerTableRecord), Nothing)
+            If mode = OpenMode.ForWrite AndAlso layer IsNot Nothing AndAlso layer.IsLocked AndAlso Not forceOnLockedLayers Then Throw New InvalidOperationException("eOnLockedLayer")
             If mode = OpenMode.ForWrite AndAlso Not pSaved.ContainsKey(id.Obj) Then pSaved.Add(id.Obj, id.Obj.Snapshot())
             Return id.Obj
         End Function
@@ -222,9 +227,19 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             If add Then pCreated.Add(obj)
         End Sub
 
+        ''' <summary>
+        ''' A nested transaction hands what it changed to the one around it, so aborting that one
+        ''' undoes these changes too.
+        ''' </summary>
         Public Sub Commit()
             pEnded = True
             pManager.Ended(Me)
+            Dim outer As Transaction = pManager.TopTransaction
+            If outer Is Nothing Then Return
+            For Each saved As KeyValuePair(Of DBObject, DBObject) In pSaved
+                If Not outer.pSaved.ContainsKey(saved.Key) Then outer.pSaved.Add(saved.Key, saved.Value)
+            Next
+            outer.pCreated.AddRange(pCreated)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -235,7 +250,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             For Each obj As DBObject In pCreated
                 obj.Database.Objects.Remove(obj.Handle.Value)
             Next
-            Commit()
+            pEnded = True
+            pManager.Ended(Me)
         End Sub
     End Class
 
@@ -264,6 +280,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits SymbolTable
     End Class
 
+    Public NotInheritable Class LayerTable
+        Inherits SymbolTable
+    End Class
+
     Public MustInherit Class SymbolTableRecord
         Inherits DBObject
         Public Property Name As String
@@ -271,6 +291,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public NotInheritable Class TextStyleTableRecord
         Inherits SymbolTableRecord
+    End Class
+
+    ''' <summary>A layer; entities on a locked one open for write only when forced.</summary>
+    Public NotInheritable Class LayerTableRecord
+        Inherits SymbolTableRecord
+        Public Property IsLocked As Boolean
     End Class
 
     ''' <summary>A block definition, or model or paper space: enumerates its entities.</summary>

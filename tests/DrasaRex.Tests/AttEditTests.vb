@@ -32,6 +32,14 @@ Public Class AttEditTests
         palette.SelectionChanged(doc, SelectionSet.FromObjectIds(refs.Select(Function(ref) ref.ObjectId).ToArray()))
     End Sub
 
+    ''' <summary>Types the value into the tag's row, as the user edits the cell.</summary>
+    Private Sub TypeValue(tag As String, value As String)
+        Grid.CurrentCell = RowOf(Grid, tag).Cells(2)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = value
+        Grid.EndEdit()
+    End Sub
+
     ''' <summary>Picks the value in the list of the tag's row and double-clicks it.</summary>
     Private Sub DoubleClickValue(owner As Control, tag As String, value As String)
         Dim dgv As DataGridView = Find(Of DataGridView)(owner, "dgv_Atts")
@@ -47,10 +55,12 @@ Public Class AttEditTests
         SelectBlocks(r1, r2)
         Assert.Equal("''Variiert**", RowOf(Grid, "A").Cells(2).Value)
 
-        Grid.CurrentCell = RowOf(Grid, "A").Cells(2)
-        Grid.BeginEdit(True)
-        Grid.EditingControl.Text = "new"
-        Grid.EndEdit()
+        TypeValue("A", "new")
+        Assert.Equal({"A=new B=same", "A=new B=same Z=extra"}, {TextsOf(doc, r1), TextsOf(doc, r2)})
+
+        ' A block on a locked layer fails the write, which then changes no block and is shown.
+        PutOnLockedLayer(doc, r2)
+        Assert.Contains("eOnLockedLayer", Shown(Sub() TypeValue("A", "other")))
         Assert.Equal({"A=new B=same", "A=new B=same Z=extra"}, {TextsOf(doc, r1), TextsOf(doc, r2)})
     End Sub
 
@@ -94,6 +104,12 @@ Public Class AttEditTests
         DoubleClickValue(dialog, "A", "2")
         Assert.Equal("2", RowOf(Find(Of DataGridView)(dialog, "dgv_Atts"), "A").Cells(2).Value)
         Assert.Equal("A=1 B=same", TextsOf(doc, r1))
+
+        ' On a locked layer Speichern writes nothing, shows why and leaves the dialog open.
+        Dim layer As LayerTableRecord = PutOnLockedLayer(doc, r1)
+        Assert.Contains("eOnLockedLayer", Shown(Sub() Find(Of Button)(dialog, "cmd_Save").PerformClick()))
+        Assert.Equal("A=1 B=same", TextsOf(doc, r1))
+        layer.IsLocked = False
 
         Find(Of Button)(dialog, "cmd_Save").PerformClick()
         Assert.Equal("A=2 B=same", TextsOf(doc, r1))

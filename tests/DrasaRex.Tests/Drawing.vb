@@ -24,7 +24,7 @@ Module Drawing
         Return obj.Handle.Value.ToString("X")
     End Function
 
-    ''' <summary>A text style; the stand-in has no layers or linetypes, so its id stands for those too.</summary>
+    ''' <summary>A text style; the stand-in has no linetypes, so the tests also use its id where a layer or linetype id is only compared.</summary>
     Function AddStyle(doc As Document, name As String) As ObjectId
         Using ta As Transaction = doc.TransactionManager.StartTransaction()
             Dim id As ObjectId = CType(ta.GetObject(doc.Database.TextStyleTableId, OpenMode.ForWrite), TextStyleTable).Add(New TextStyleTableRecord With {.Name = name})
@@ -61,6 +61,29 @@ Module Drawing
             ta.Commit()
             Return ref
         End Using
+    End Function
+
+    ''' <summary>Puts the reference on a new, locked layer, which it returns.</summary>
+    Function PutOnLockedLayer(doc As Document, ref As BlockReference) As LayerTableRecord
+        Using ta As Transaction = doc.TransactionManager.StartTransaction()
+            Dim layer As New LayerTableRecord With {.Name = "locked", .IsLocked = True}
+            ref.LayerId = CType(ta.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite), LayerTable).Add(layer)
+            ta.Commit()
+            Return layer
+        End Using
+    End Function
+
+    ''' <summary>What the action writes to the command line, where the stand-ins show messages.</summary>
+    Function Shown(action As Action) As String
+        Dim saved As TextWriter = Console.Out
+        Dim written As New StringWriter
+        Console.SetOut(written)
+        Try
+            action()
+        Finally
+            Console.SetOut(saved)
+        End Try
+        Return written.ToString()
     End Function
 
     Function AttributesOf(doc As Document, ref As BlockReference) As Dictionary(Of String, AttributeReference)
