@@ -37,6 +37,7 @@ Public Class F_AttEdit
     ''' let the user edit the Value
     ''' </summary>
     Private Sub lst_AttVals_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lst_AttVals.MouseDoubleClick
+        If lst_AttVals.SelectedItem Is Nothing Then Exit Sub
         ' Only the bound entry in atts changes; Speichern writes it to the drawing.
         dgv_Atts.CurrentRow.Cells("col_AttValue").Value = lst_AttVals.SelectedItem
     End Sub

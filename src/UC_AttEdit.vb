@@ -246,6 +246,7 @@ Public Class UC_AttEdit
     End Sub
 
     Private Sub lst_AttVals_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lst_AttVals.MouseDoubleClick
+        If lst_AttVals.SelectedItem Is Nothing Then Return
         ' Set the value of the current cell to the value selected in the listbox
         dgv_Atts.SelectedRows.Item(0).Cells("col_AttValue").Value = lst_AttVals.SelectedItem
         writeAtts(dgv_Atts.SelectedCells(dgv_Atts.SelectedCells.Count - 1).RowIndex)

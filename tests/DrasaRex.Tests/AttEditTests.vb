@@ -69,6 +69,9 @@ Public Class AttEditTests
         SelectBlocks(r1, r2)
         Assert.Equal("same", RowOf(Grid, "B").Cells(2).Value)
 
+        ' A double-click on the list with no value picked writes nothing.
+        Raise(Find(Of ListBox)(palette, "lst_AttVals"), "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+        Assert.Equal({"A=1 B=same", "A=2 B=same Z=extra"}, {TextsOf(doc, r1), TextsOf(doc, r2)})
         DoubleClickValue(palette, "A", "2")
         Assert.Equal({"A=2 B=same", "A=2 B=same Z=extra"}, {TextsOf(doc, r1), TextsOf(doc, r2)})
 
