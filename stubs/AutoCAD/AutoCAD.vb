@@ -113,7 +113,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Add(New BlockTableRecord With {.Name = "*Model_Space"}, BlockTableId.Obj)
             Add(New BlockTableRecord With {.Name = "*Paper_Space"}, BlockTableId.Obj)
             Add(New TextStyleTableRecord With {.Name = "Standard"}, TextStyleTableId.Obj)
-            Add(New LayerTableRecord With {.Name = "0"}, LayerTableId.Obj)
         End Sub
 
         ''' <summary>Gives the object a handle and puts it into the drawing, held by owner.</summary>
