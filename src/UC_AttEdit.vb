@@ -7,7 +7,7 @@ Imports Autodesk.AutoCAD.EditorInput
 ''' </summary>
 Public Class UC_AttEdit
 
-    Private Sub F_AttEdit_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub UC_AttEdit_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 
