@@ -187,14 +187,14 @@ Public Class UC_AttEdit
         'Zwischenspeichern des Alten Wertes
         'Problem wenn verscheidene eingabe posisbilitäten mit einer Textbox. und Combobox gearbeitet wird
 
-        oldVal = CType(dgv_Atts.Rows(e.RowIndex).Cells(2).Value, String)
+        oldVal = CType(dgv_Atts.Rows(e.RowIndex).Cells("col_AttValue").Value, String)
 
     End Sub
 
     Private Sub dgv_Atts_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgv_Atts.CellEndEdit
 
         'Schreiben des Wertes
-        If oldVal <> dgv_Atts.Rows(e.RowIndex).Cells(2).Value.ToString Then
+        If oldVal <> dgv_Atts.Rows(e.RowIndex).Cells("col_AttValue").Value.ToString Then
 
             'Write changes in Points
             writeAtts(e.RowIndex)
@@ -210,11 +210,8 @@ Public Class UC_AttEdit
         Dim DocLock As DocumentLock = Nothing
 
         Try
-            ' Cell indices follow the designer column order, not the display order.
-            ' AllowUserToOrderColumns only moves the columns on screen, so 0 stays the tag and 2
-            ' the value.
-            Dim val As String = dgv_Atts.Rows(rowindex).Cells(2).Value
-            Dim Attrname As String = dgv_Atts.Rows(rowindex).Cells(0).Value
+            Dim val As String = dgv_Atts.Rows(rowindex).Cells("col_AttValue").Value
+            Dim Attrname As String = dgv_Atts.Rows(rowindex).Cells("col_AttTag").Value
             'LOCK DocumentSpace
             DocLock = CurDoc.LockDocument
 
