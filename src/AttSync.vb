@@ -296,7 +296,6 @@ Public Class AttSync
         Dim SelEnt As PromptEntityResult = doc.Editor.GetEntity("Block zum syncronisieren auswählen")
         If SelEnt.Status = PromptStatus.OK Then
             Dim ta As Transaction = Nothing
-            Dim dLOCK As DocumentLock = Nothing
             Try
                 Dim BlkName As String = ""
                 ta = doc.TransactionManager.StartTransaction()
@@ -354,7 +353,7 @@ Public Class AttSync
     Public Shared Sub DoAttSync(doc As Document, Blockname As String, justnewAtts As Boolean, isdynamicBlock As Boolean)
         ' The last message ID is captured before the sync, so only messages added during this
         ' run are checked and shown afterwards.
-        Dim MsgID As Integer = CInt(TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All))
+        Dim MsgID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
         Dim ta As Transaction = Nothing
         Dim dLOCK As DocumentLock = Nothing
         Try
@@ -387,11 +386,9 @@ Public Class AttSync
 
                 If BlkRefs IsNot Nothing Then
                     If BlkRefs.Count > 0 Then
-                        Dim bidx As Integer = 0
                         For Each blkObj As DBObject In BlkRefs
                             Dim BlkRef As BlockReference = DirectCast(blkObj, BlockReference)
                             SyncBlk(ta, BlkRef, DefinedAtts, justnewAtts)
-                            bidx += 1
                         Next
                     End If
                 End If
@@ -400,8 +397,8 @@ Public Class AttSync
             ta.Dispose()
             dLOCK.Dispose()
             ' Messages are shown only if an error was recorded since MsgID.
-            If TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(CLng(MsgID)) = True Then
-                TORTERIOTools.TORTERIOMessaging.MessagesShow(CLng(MsgID), TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
+            If TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(MsgID) = True Then
+                TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgID, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
             End If
 
         Catch ex As System.Exception
@@ -410,7 +407,7 @@ Public Class AttSync
             If ta IsNot Nothing Then ta.Dispose()
             If dLOCK IsNot Nothing Then dLOCK.Dispose()
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Synchronisieren von " & Blockname, "DrasaRex.AttSync.DoAttSync", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
-            TORTERIOTools.TORTERIOMessaging.MessagesShow(CLng(MsgID), TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
+            TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgID, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
         End Try
     End Sub
     ''' <summary>

@@ -53,11 +53,8 @@ Public Class UC_AttEdit
         CurDoc = doc 'aktualisieren des Dokumentes (kann sich ebenfalls geändert haben)
         If sel IsNot Nothing AndAlso sel.Count > 0 Then
             Dim trans As Transaction = Nothing
-            Dim DocLock As DocumentLock = Nothing
 
             Try
-                Dim ARegister As String = ""
-
                 'open transaction
                 trans = doc.TransactionManager.StartTransaction()
 
